@@ -15,6 +15,7 @@ Public Class Station
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "myDB.s3db"), Path.Combine(Folder, "myDB.s3db"))
         Scanner = Process.Start(New ProcessStartInfo("bash", "scanner.sh " & Folder & " 3") With {
             .UseShellExecute = False, .RedirectStandardInput = True, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+        Scanner.StandardInput.AutoFlush = True
         Assert.True(WaitFor(Function() File.Exists(Path.Combine(Folder, "COM3"))))
         Directory.SetCurrentDirectory(Folder)
         Form = New Form1()
@@ -98,11 +99,9 @@ Public Class StationTests
         Using station As New Station()
             Dim scanned = station.Form.Controls("lbScanned")
             station.Scanner.StandardInput.WriteLine("ITEM-000")
-            station.Scanner.StandardInput.Flush()
             Assert.True(Station.WaitFor(Function() scanned.Text = "ITEM-000"))
             Assert.Equal(Color.SkyBlue, scanned.BackColor)
             station.Scanner.StandardInput.WriteLine("ITEM-999")
-            station.Scanner.StandardInput.Flush()
             Assert.True(Station.WaitFor(Function() scanned.Text = "ITEM-999"))
             Assert.Equal(Color.Pink, scanned.BackColor)
         End Using
