@@ -49,6 +49,7 @@ Public Class Form1
         res = PlcInterface.initAdapter()
         If (res <> 0) Then
             connected = False
+            closeSocket(PlcSerial.rfd)
             Me.Text = title & "    PLC Status:  DisConnected " & IPPLC
             Exit Sub
         End If
@@ -57,6 +58,7 @@ Public Class Form1
 
         If (res <> 0) Then
             connected = False
+            closeSocket(PlcSerial.rfd)
             Me.Text = title & "    PLC Status:  DisConnected " & IPPLC
         Else
             connected = True
@@ -116,11 +118,17 @@ Public Class Form1
                      End While
                  End Sub)
         ' Import and display refresh run every 2 seconds while the form is visible; the Refresh
-        ' button runs the same pair.
+        ' button runs the same pair. A failed pass shows its error and the next pass tries again.
         Task.Run(Sub()
                      While Me.Visible = True
-                         ReadMES()
-                         RefreshDB()
+                         Try
+                             ReadMES()
+                             RefreshDB()
+                         Catch ex As Exception
+                             Me.Invoke(Sub()
+                                           lbStatus.Text = Now.ToString("dd MMM HH:mm:ss") & vbCrLf & ex.Message
+                                       End Sub)
+                         End Try
                          System.Threading.Thread.Sleep(2000)
                      End While
                  End Sub)
@@ -139,6 +147,7 @@ Public Class Form1
     End Sub
     Sub ReadMES()
         Dim di As DirectoryInfo = New DirectoryInfo(mes)
+        cnt = 0
         Try
             ' Oldest files first, so when several orders arrive the most recently written one is
             ' left in the database. GetFiles does not descend into the Processed subfolder.
@@ -183,8 +192,7 @@ Public Class Form1
                               End Sub)
 
                 End Try
-                ' cnt is a form field and is not reset in this method; the loop stops once it
-                ' passes 10.
+                ' cnt is reset at the start of each pass; the loop stops once it passes 10.
                 cnt += 1
                 If cnt > 10 Then
                     Exit For
@@ -192,7 +200,9 @@ Public Class Form1
             Next
 
         Catch ex As Exception
-
+            Me.Invoke(Sub()
+                          lbStatus.Text = Now.ToString("dd MMM HH:mm:ss") & vbCrLf & ex.Message
+                      End Sub)
         End Try
     End Sub
     ''' <summary>

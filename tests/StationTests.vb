@@ -59,6 +59,18 @@ Public Class StationTests
             Assert.Equal("WC01", station.Text("lbWorkCenter"))
             Assert.Equal("ITEM-000", station.Text("lbDefault"))
             Assert.Equal("PO-000", station.Text("ProcessOrderValue"))
+
+            ' A pass that fails on an empty table shows its error, and a later pass shows the new row.
+            Using conn As New SQLite.SQLiteConnection("Data Source=" & Path.Combine(station.Folder, "myDB.s3db"))
+                conn.Open()
+                Dim cmd As New SQLite.SQLiteCommand("delete from itemcode", conn)
+                cmd.ExecuteNonQuery()
+                Assert.True(Station.WaitFor(Function() station.Text("lbStatus") <> ""))
+                cmd.CommandText = "insert into itemcode values ('ITEM-7', 'PO-7')"
+                cmd.ExecuteNonQuery()
+            End Using
+            Assert.True(Station.WaitFor(Function() station.Text("ProcessOrderValue") = "PO-7"))
+            Assert.Equal("ITEM-7", station.Text("lbDefault"))
         End Using
     End Sub
 

@@ -29,6 +29,14 @@ Public Class libnodave
         End SyncLock
     End Function
 
+    ' Closes the socket behind a handle from openSocket.
+    Public Shared Function closeSocket(h As Integer) As Integer
+        SyncLock sockets
+            sockets(h - 1).Close()
+        End SyncLock
+        Return 0
+    End Function
+
     Public Class daveInterface
         Friend Socket As Socket
         Private ReadOnly fds As daveOSserialType
