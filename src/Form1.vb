@@ -134,7 +134,7 @@ Public Class Form1
                  End Sub)
 
     End Sub
-    Sub refreshDB()
+    Sub RefreshDB()
         Dim dtScandata As DataTable
         Dim daScandata As New SQLite.SQLiteDataAdapter("select * from itemcode", sql_conn)
         dtScandata = New DataTable
@@ -167,7 +167,7 @@ Public Class Form1
                     Dim itemcode As String = ds1.Rows(0)(0).ToString
                     If wc = lbWorkCenter.Text Then
                         ' With no WHERE clause every row is overwritten, so the itemcode table
-                        ' acts as one current-order record; refreshDB reads only its first row.
+                        ' acts as one current-order record; RefreshDB reads only its first row.
                         ' Fill serves only to execute the statement.
                         Dim daScandata As New SQLite.SQLiteDataAdapter("update itemcode set itemcode=@itemcode,po=@po", sql_conn)
                         daScandata.SelectCommand.Parameters.AddWithValue("@itemcode", itemcode)
