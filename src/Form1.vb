@@ -71,8 +71,8 @@ Public Class Form1
         title = Me.Text
         Dim ds_config As New DataSet
         ds_config.ReadXml(strpath & "\Config.xml")
-        Dim slqdb As String = strpath & "\myDB.s3db"
-        sql_conn = New SQLite.SQLiteConnection("Data Source=" & slqdb & ";Version=3;")
+        Dim sqldb As String = strpath & "\myDB.s3db"
+        sql_conn = New SQLite.SQLiteConnection("Data Source=" & sqldb & ";Version=3;")
         mes = ds_config.Tables(0).Rows(0).Item("MES")
         lbWorkCenter.Text = ds_config.Tables(0).Rows(0).Item("MachineName")
         IPPLC = ds_config.Tables(0).Rows(0).Item("IPPLC")
