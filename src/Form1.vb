@@ -135,14 +135,14 @@ Public Class Form1
 
     End Sub
     Sub RefreshDB()
-        Dim dtScandata As DataTable
-        Dim daScandata As New SQLite.SQLiteDataAdapter("select * from itemcode", sql_conn)
-        dtScandata = New DataTable
-        daScandata.Fill(dtScandata)
+        Dim dtItemcode As DataTable
+        Dim daItemcode As New SQLite.SQLiteDataAdapter("select * from itemcode", sql_conn)
+        dtItemcode = New DataTable
+        daItemcode.Fill(dtItemcode)
         Me.Invoke(Sub()
                       ' Rows(0) throws when itemcode is empty, so the table needs one seeded row.
-                      lbDefault.Text = dtScandata.Rows(0).Item("itemcode")
-                      ProcessOrderValue.Text = dtScandata.Rows(0).Item("po")
+                      lbDefault.Text = dtItemcode.Rows(0).Item("itemcode")
+                      ProcessOrderValue.Text = dtItemcode.Rows(0).Item("po")
                   End Sub)
     End Sub
     Sub ReadMES()
@@ -163,16 +163,16 @@ Public Class Form1
                     Dim po As String = dt.Rows(0)("ProcessOrderNumber").ToString
                     Dim wc As String = dt.Rows(0)("WorkCenter").ToString
 
-                    Dim ds1 As DataTable = ds.Tables(3)
-                    Dim itemcode As String = ds1.Rows(0)(0).ToString
+                    Dim dtItem As DataTable = ds.Tables(3)
+                    Dim itemcode As String = dtItem.Rows(0)(0).ToString
                     If wc = lbWorkCenter.Text Then
                         ' With no WHERE clause every row is overwritten, so the itemcode table
                         ' acts as one current-order record; RefreshDB reads only its first row.
                         ' Fill serves only to execute the statement.
-                        Dim daScandata As New SQLite.SQLiteDataAdapter("update itemcode set itemcode=@itemcode,po=@po", sql_conn)
-                        daScandata.SelectCommand.Parameters.AddWithValue("@itemcode", itemcode)
-                        daScandata.SelectCommand.Parameters.AddWithValue("@po", po)
-                        daScandata.Fill(New DataSet)
+                        Dim daItemcode As New SQLite.SQLiteDataAdapter("update itemcode set itemcode=@itemcode,po=@po", sql_conn)
+                        daItemcode.SelectCommand.Parameters.AddWithValue("@itemcode", itemcode)
+                        daItemcode.SelectCommand.Parameters.AddWithValue("@po", po)
+                        daItemcode.Fill(New DataSet)
                         Me.Invoke(Sub()
                                       lbStatus.Text = "Update OK " & Now.ToString("dd MMM HH:mm:ss")
                                   End Sub)
