@@ -236,15 +236,15 @@ Public Class Form1
 
     Public Function EncryptPassword(ByVal Password As String) As String
 
-        Dim ss1 As String
-        ss1 = Encrypt(Password, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER")
+        Dim encrypted As String
+        encrypted = Encrypt(Password, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER")
 
         ' Drops the last two Base64 characters. A 16-byte ciphertext (a password of up to 15 UTF-8
         ' bytes) is 24 characters ending in "==", so only padding goes. Decrypt needs the full
         ' string back.
-        ss1 = Mid(ss1, 1, ss1.Length - 2)
+        encrypted = Mid(encrypted, 1, encrypted.Length - 2)
 
-        Return ss1
+        Return encrypted
 
     End Function
     Public Function Encrypt(ByVal plainText _
