@@ -210,7 +210,6 @@ Public Class Form1
     ''' ones used to encrypt.
     ''' </summary>
     Public Function Decrypt(cipherText As String, passPhrase As String, saltvalue As String) As String
-        Dim hashAlgorithm As String = "SHA1"
         Dim passwordIterations As Integer = 2
         Dim initialVector As String = "@1B2c3D4e5F6g7H8"
         Dim keySize As Integer = 256
@@ -250,13 +249,11 @@ Public Class Form1
     Public Function Encrypt(ByVal plainText _
             As String, ByVal PassPhrase As String, ByVal SaltValue As String, Optional ByVal ToInteger As Boolean = False) As String
 
-        Dim hashAlgorithm As String
         Dim passwordIterations As Integer
         Dim initialVector As String
         Dim keySize As Integer
 
         'Preset Passing Password
-        hashAlgorithm = "SHA1"
         passwordIterations = 2
         initialVector = "@1B2c3D4e5F6g7H8"
         keySize = 256
